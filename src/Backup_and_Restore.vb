@@ -14,6 +14,7 @@ Public Class Backup_and_Restore
         Dim OriginalHostFile As String = Nothing
         ' This first pass only looks for the marker; if any line contains it, the file is returned
         ' whole and unchanged.
+        If Not IO.File.Exists(HostLocation) Then Return "Fail"
         Dim Read As New IO.StreamReader(HostLocation)
         Do Until Read.EndOfStream
             Added = Read.ReadLine()
@@ -43,7 +44,7 @@ Public Class Backup_and_Restore
                 Dim Reader1 As New IO.StreamReader(HostLocation)
 
 
-                Do Until Ctr = HostCtr - 2 Or Reader1.EndOfStream
+                Do Until Ctr > HostCtr - 2 Or Reader1.EndOfStream
                     Dim ReadLine As String = Reader1.ReadLine
                     If ModifiedHostFile <> Nothing Then
                         ModifiedHostFile += vbNewLine + ReadLine
@@ -137,18 +138,18 @@ Public Class Backup_and_Restore
                 MsgBox("The HOSTS file you specified is invalid", MsgBoxStyle.Critical, "Invalid HOSTS")
                 Exit Sub
             Else
-                Dim Restore As New IO.StreamReader(Txtlocation)
-                Dim ReadFile As String = Restore.ReadToEnd()
-                ' Only files carrying the marker that BackupHost inserts can be restored; the
-                ' message gives the exact line to add by hand.
-                If InStr(ReadFile, "#This HOSTS file has been edited with LordeNor - Host File Waker") = 0 Then
-                    MsgBox("Invalid HOSTS File. This HOSTS file was not created by SHFW." + vbNewLine + vbNewLine + "Add this line to your HOSTS file manually to enable restore:" + vbNewLine + "#This HOSTS file has been edited with LordeNor - Host File Waker", MsgBoxStyle.Critical, "Invalid HOSTS")
-                    Exit Sub
-
-                End If
-                Restore.Dispose()
-                Restore.Close()
                 If IO.File.Exists(Txtlocation) Then
+                    Dim Restore As New IO.StreamReader(Txtlocation)
+                    Dim ReadFile As String = Restore.ReadToEnd()
+                    ' Only files carrying the marker that BackupHost inserts can be restored; the
+                    ' message gives the exact line to add by hand.
+                    If InStr(ReadFile, "#This HOSTS file has been edited with LordeNor - Host File Waker") = 0 Then
+                        MsgBox("Invalid HOSTS File. This HOSTS file was not created by SHFW." + vbNewLine + vbNewLine + "Add this line to your HOSTS file manually to enable restore:" + vbNewLine + "#This HOSTS file has been edited with LordeNor - Host File Waker", MsgBoxStyle.Critical, "Invalid HOSTS")
+                        Exit Sub
+
+                    End If
+                    Restore.Dispose()
+                    Restore.Close()
                     Dim p As New ProcessStartInfo
                     p.FileName = "cmd.exe"
                     p.WindowStyle = ProcessWindowStyle.Hidden
@@ -187,8 +188,7 @@ Public Class Backup_and_Restore
                         End Try
                     End If
                 Else
-                    ' Reached only when the path has no extension and the file was readable yet is
-                    ' no longer found.
+                    ' Reached when no file stands at the path without extension.
                     MsgBox("The path you supplied is invalid.", MsgBoxStyle.Exclamation, "Invalid path")
                     Exit Sub
                 End If

@@ -123,7 +123,7 @@ Module CTES_Crypt
         Dim Token_TokenKeys As Double = 0.1 * TokenCtr
         Dim Token_Ctr = TokenCtr
 
-        Dim CipherTextAsciis(TokenCtr) As Char
+        Dim CipherTextAsciis(TokenCtr - 1) As Char
         For TokenCnt As Integer = 0 To TokenCtr - 1
             ' Token_Ctr counts down, so the first token is multiplied by the token count and the
             ' last by 1, minus TokenKeys × 0.1 × token count, rounded to Integer. With key 1 and
