@@ -53,9 +53,10 @@ Friend Module Modal
 
     Private Function Field(ByVal target As Object, ByVal name As String) As Object
         Dim type As Type = target.GetType()
-        Do While type.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic) Is Nothing
+        Do
+            Dim found As FieldInfo = type.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic)
+            If found IsNot Nothing Then Return found.GetValue(target)
             type = type.BaseType
         Loop
-        Return type.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(target)
     End Function
 End Module
