@@ -19,9 +19,8 @@ Public Class Backup_and_Restore
             ' A path starting with a backslash resolves against the root of the current drive.
             If IO.File.Exists("\Windows\System32\drivers\etc\hosts") Then
                 Try
-                    ' Copy without overwrite throws if the chosen file already exists, which lands
-                    ' in the catch.
-                    IO.File.Copy("\Windows\System32\drivers\etc\hosts", path)
+                    ' Copy overwrites a chosen file that the save dialog has asked to replace.
+                    IO.File.Copy("\Windows\System32\drivers\etc\hosts", path, True)
                     MsgBox("Hosts file has been successfully backup.", MsgBoxStyle.Information, "Backup successful")
                 Catch ex As Exception
                     MsgBox("Fail to copy the Hosts file. The file might be in use by another application.", MsgBoxStyle.Critical, "Backup Error")
@@ -56,10 +55,9 @@ Public Class Backup_and_Restore
                 Dim conf As Integer
                 conf = MsgBox("Host file already exists. Replace the existing file?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "File already exists")
                 If conf = vbYes Then
-                    ' Deleted first because Copy without overwrite throws when the target exists.
-                    Kill("\Windows\System32\drivers\etc\hosts")
                     Try
-                        IO.File.Copy(locpath, "\Windows\System32\drivers\etc\hosts")
+                        ' Copy overwrites in one step, so a failed copy leaves the old file in place.
+                        IO.File.Copy(locpath, "\Windows\System32\drivers\etc\hosts", True)
                         MsgBox("Host file was successfully restored.", MsgBoxStyle.Information, "Restore completed")
                     Catch ex As Exception
                         MsgBox("Fail to restore the host file. Please make sure that the file is not in use by another application and that you have sufficient privileges.", MsgBoxStyle.Critical, "Cannot restore Hosts file")

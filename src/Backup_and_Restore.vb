@@ -14,16 +14,19 @@ Public Class Backup_and_Restore
         Dim OriginalHostFile As String = Nothing
         ' This first pass only looks for the marker; if any line contains it, the file is returned
         ' whole and unchanged.
-        If Not IO.File.Exists(HostLocation) Then Return "Fail"
-        Dim Read As New IO.StreamReader(HostLocation)
-        Do Until Read.EndOfStream
-            Added = Read.ReadLine()
-            If InStr(Added, "#This HOSTS file has been edited with LordeNor - Host File Waker") <> 0 Then
-                EditTrigger = True
-            End If
-        Loop
-        Read.Dispose()
-        Read.Close()
+        Try
+            Dim Read As New IO.StreamReader(HostLocation)
+            Do Until Read.EndOfStream
+                Added = Read.ReadLine()
+                If InStr(Added, "#This HOSTS file has been edited with LordeNor - Host File Waker") <> 0 Then
+                    EditTrigger = True
+                End If
+            Loop
+            Read.Dispose()
+            Read.Close()
+        Catch ex As Exception
+            Return "Fail"
+        End Try
         If EditTrigger = False Then
             Try
 
@@ -106,6 +109,7 @@ Public Class Backup_and_Restore
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim savedLoc As String = Nothing
+        SaveFileDialog.FileName = Nothing
         SaveFileDialog.ShowDialog()
         savedLoc = SaveFileDialog.FileName
         ' Proceeds only when the dialog holds a file name; the hosts file is read only after a
@@ -144,6 +148,7 @@ Public Class Backup_and_Restore
                     ' Only files carrying the marker that BackupHost inserts can be restored; the
                     ' message gives the exact line to add by hand.
                     If InStr(ReadFile, "#This HOSTS file has been edited with LordeNor - Host File Waker") = 0 Then
+                        Restore.Close()
                         MsgBox("Invalid HOSTS File. This HOSTS file was not created by SHFW." + vbNewLine + vbNewLine + "Add this line to your HOSTS file manually to enable restore:" + vbNewLine + "#This HOSTS file has been edited with LordeNor - Host File Waker", MsgBoxStyle.Critical, "Invalid HOSTS")
                         Exit Sub
 
@@ -163,12 +168,11 @@ Public Class Backup_and_Restore
                         Dim res As MsgBoxResult = MsgBox("Host file already exists. Replace the existing file?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "File already exists")
                         If res = MsgBoxResult.Yes Then
                             Try
-                                ' File.Copy without overwrite fails if the target exists, so the
-                                ' old file is deleted first. The path has no drive letter, so it
-                                ' resolves against the current drive. If either step throws, the
-                                ' access message is shown.
-                                Kill("\Windows\System32\drivers\etc\hosts")
-                                IO.File.Copy(Txtlocation, LordeNor.HFLocation)
+                                ' File.Copy overwrites the old file in one step, so a failed copy
+                                ' leaves it in place. The path has no drive letter, so it resolves
+                                ' against the current drive. If the copy throws, the access
+                                ' message is shown.
+                                IO.File.Copy(Txtlocation, LordeNor.HFLocation, True)
                                 MsgBox("Host file was successfully restored.", MsgBoxStyle.Information, "Restore completed")
                             Catch ex As Exception
                                 MsgBox("Access to the HOSTS file was forbidden. It be might being in used in another application or access to it was prevented by your Anti-Virus.", MsgBoxStyle.Critical, "  Access Prohibited")

@@ -1,5 +1,5 @@
 ' Main window. HFLocation is the hosts file that Backup_and_Restore backs up and restores; the
-' same path is deleted by Kill before a restore copies over it. Button1 opens that screen, and
+' same path is the one a restore copies over. Button1 opens that screen, and
 ' chkFlushDNS asks it to call FlushDNS after a restore.
 Public Class LordeNor
 

@@ -48,15 +48,23 @@ Public Class BackupAndRestoreTests
         Dim backup As String = IO.Path.Combine(Folder, "hosts")
         Dim shown As List(Of String) = Answer(AddressOf screen.Button1.PerformClick, backup, "OK")
         Assert.Equal({"Hosts file has been successfully backup."}, shown)
-        Assert.Equal(screen.BackupHost(Hosts), IO.File.ReadAllText(backup))
+        Dim saved As String = IO.File.ReadAllText(backup)
+        Assert.Equal(screen.BackupHost(Hosts), saved)
+        ' A later backup whose save dialog is cancelled writes nothing.
+        IO.File.WriteAllText(Hosts, "127.0.0.1 b")
+        Assert.Empty(Answer(AddressOf screen.Button1.PerformClick))
+        Assert.Equal(saved, IO.File.ReadAllText(backup))
     End Sub
 
     <Fact>
-    Public Sub BackupOfAMissingHostsFileSaysSoAndWritesNothing()
+    Public Sub BackupOfAMissingOrLockedHostsFileSaysSoAndWritesNothing()
         Dim screen As Global.SelsaNo.Backup_and_Restore = Open()
         Dim backup As String = IO.Path.Combine(Folder, "hosts")
         Dim shown As List(Of String) = Answer(AddressOf screen.Button1.PerformClick, backup, "OK")
-        Assert.Equal({"Hosts file does not exist! Please create a HOSTS file first."}, shown)
+        Using locked As New IO.FileStream(Hosts, IO.FileMode.Create, IO.FileAccess.ReadWrite, IO.FileShare.None)
+            shown.AddRange(Answer(AddressOf screen.Button1.PerformClick, backup, "OK"))
+        End Using
+        Assert.Equal({"Hosts file does not exist! Please create a HOSTS file first.", "Hosts file does not exist! Please create a HOSTS file first."}, shown)
         Assert.False(IO.File.Exists(backup))
     End Sub
 
@@ -75,6 +83,8 @@ Public Class BackupAndRestoreTests
     Public Sub BrowsePutsTheChosenFileIntoTheRestorePath()
         Dim screen As Global.SelsaNo.Backup_and_Restore = Open()
         Dim backup As String = MakeFile("hosts", Marker)
+        ' The dialog would otherwise open in the last folder used, which an earlier test removed.
+        screen.OpenFileDialog.InitialDirectory = Folder
         Answer(AddressOf screen.Button2.PerformClick, backup)
         Assert.Equal(backup, screen.txtloc.Text)
     End Sub
@@ -83,7 +93,8 @@ Public Class BackupAndRestoreTests
     Public Sub RestoreRefusesWhatIsNotABackupWithItsOwnMessage()
         Dim screen As Global.SelsaNo.Backup_and_Restore = Open()
         Dim shown As New List(Of String)
-        For Each location As String In {"", MakeFile("hosts.txt", Marker), MakeFile("plain", "127.0.0.1 a"), IO.Path.Combine(Folder, "missing")}
+        Dim plain As String = MakeFile("plain", "127.0.0.1 a")
+        For Each location As String In {"", MakeFile("hosts.txt", Marker), plain, IO.Path.Combine(Folder, "missing")}
             screen.txtloc.Text = location
             shown.AddRange(Answer(AddressOf screen.Button3.PerformClick, "OK"))
         Next
@@ -92,6 +103,8 @@ Public Class BackupAndRestoreTests
                       "Invalid HOSTS File. This HOSTS file was not created by SHFW." + vbNewLine + vbNewLine + "Add this line to your HOSTS file manually to enable restore:" + vbNewLine + Marker,
                       "The path you supplied is invalid."}, shown)
         Assert.False(IO.File.Exists(Hosts))
+        ' The refused file is no longer held open.
+        IO.File.AppendAllText(plain, Marker)
     End Sub
 
     <Fact>
