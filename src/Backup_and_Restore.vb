@@ -9,16 +9,16 @@ Public Class Backup_and_Restore
         Dim HostCtr As Integer
 
         Dim TriggeredHost As String = Nothing
-        Dim Added As String
+        Dim HostLine As String
         Dim EditTrigger As Boolean = False
-        Dim OriginalHostFile As String = Nothing
+        Dim EditedHostFile As String = Nothing
         ' This first pass only looks for the marker; if any line contains it, the file is returned
         ' whole and unchanged.
         Try
             Dim Read As New IO.StreamReader(HostLocation)
             Do Until Read.EndOfStream
-                Added = Read.ReadLine()
-                If InStr(Added, "#This HOSTS file has been edited with LordeNor - Host File Waker") <> 0 Then
+                HostLine = Read.ReadLine()
+                If InStr(HostLine, "#This HOSTS file has been edited with LordeNor - Host File Waker") <> 0 Then
                     EditTrigger = True
                 End If
             Loop
@@ -32,16 +32,16 @@ Public Class Backup_and_Restore
 
                 ' Counts the consecutive '#' lines at the top into HostCtr, stopping at the first
                 ' line that does not start with '#'.
-                Dim dead As New IO.StreamReader(HostLocation)
-                Do Until dead.EndOfStream
-                    Dim A As String = dead.ReadLine()
-                    If Not A.StartsWith("#") Then
+                Dim CommentReader As New IO.StreamReader(HostLocation)
+                Do Until CommentReader.EndOfStream
+                    Dim CommentLine As String = CommentReader.ReadLine()
+                    If Not CommentLine.StartsWith("#") Then
                         Exit Do
                     End If
                     HostCtr += 1
                 Loop
-                dead.Dispose()
-                dead.Close()
+                CommentReader.Dispose()
+                CommentReader.Close()
                 Dim ModifiedHostFile As String = Nothing
                 Dim Ctr As Integer = 1
                 Dim Reader1 As New IO.StreamReader(HostLocation)
@@ -58,18 +58,18 @@ Public Class Backup_and_Restore
                 Loop
 
 
-                dead.Dispose()
+                Reader1.Dispose()
                 Reader1.Close()
                 ModifiedHostFile += vbNewLine + "#This HOSTS file has been edited with LordeNor - Host File Waker"
                 Ctr = 1
-                OriginalHostFile = ModifiedHostFile
+                EditedHostFile = ModifiedHostFile
 
                 Dim Reader As New IO.StreamReader(HostLocation)
 
                 Do Until Reader.EndOfStream
                     Dim ReadLine As String = Reader.ReadLine
                     If Ctr > HostCtr - 2 Then
-                        OriginalHostFile += vbNewLine + ReadLine
+                        EditedHostFile += vbNewLine + ReadLine
                     End If
                     Ctr += 1
                 Loop
@@ -80,7 +80,7 @@ Public Class Backup_and_Restore
                 ' instead of raising.
                 Return "Fail"
             End Try
-            Return OriginalHostFile
+            Return EditedHostFile
         Else
             Try
                 'Read all the triggered host entries
@@ -115,13 +115,13 @@ Public Class Backup_and_Restore
         ' Proceeds only when the dialog holds a file name; the hosts file is read only after a
         ' destination is chosen.
         If savedLoc <> Nothing Then
-            Dim btemp As String = BackupHost(LordeNor.HFLocation)
+            Dim BackupText As String = BackupHost(LordeNor.HFLocation)
             ' A real backup whose text is exactly "Fail" would be taken as an error, since the
             ' string doubles as the failure signal.
-            If btemp <> "Fail" Then
+            If BackupText <> "Fail" Then
                 Try
                     Dim Writer1 As New IO.StreamWriter(savedLoc)
-                    Writer1.Write(btemp)
+                    Writer1.Write(BackupText)
                     Writer1.Close()
                     MsgBox("Hosts file has been successfully backup.", MsgBoxStyle.Information, "Successful")
                 Catch ex As Exception
