@@ -1,6 +1,6 @@
 ' Turns a masked string into text in two stages. UnMask maps each recognised symbol to a digit,
 ' '.' or '#'. Decrypt splits that on '#' into numeric tokens, scales each by its position and the
-' key, and reads the result as a binary character code. TokenKeys starts at 1 and changes only
+' key, and reads the result as a binary character code. TokenKey starts at 1 and changes only
 ' when CreateKey succeeds. A failed Decrypt returns Nothing and sets the flag that IsKeyInvalid
 ' reports.
 Module CTES_Crypt
@@ -8,7 +8,7 @@ Module CTES_Crypt
     ''' <summary>
     ''' Key used by Decrypt; stays 1 until a CreateKey call succeeds.
     ''' </summary>
-    Private TokenKeys As Integer = 1
+    Private TokenKey As Integer = 1
     Private InvalidKey As Boolean = False
 
     ''' <summary>
@@ -37,12 +37,12 @@ Module CTES_Crypt
     ''' </summary>
     Function Bin_To_Dec(ByVal Bin As String)
         Dim Sum As Double = 0
-        Dim Dec As Integer = Len(Bin)
+        Dim Position As Integer = Len(Bin)
         Dim Ctr As Integer = 0
-        For Ctr = 1 To Dec
-            Dim StrVal As Integer = Val(Mid(Bin, Dec, 1))
-            Dec -= 1
-            If StrVal <> "0" Then
+        For Ctr = 1 To Position
+            Dim Digit As Integer = Val(Mid(Bin, Position, 1))
+            Position -= 1
+            If Digit <> 0 Then
                 Sum += 2 ^ (Ctr - 1)
             End If
         Next
@@ -107,39 +107,38 @@ Module CTES_Crypt
     End Function
 
     Public Function Decrypt(ByVal Cipher As String) As String
-        Dim Load_CipherText(Cipher.Length) As String
+        Dim CipherTokens(Cipher.Length) As String
         Dim TokenCtr As Integer = 0
         Dim CipherCtr As Integer = 0
         ' Characters build the current token until a '#' closes it, so text after the last '#' is
         ' never converted.
         For Each CipherLetter As Char In Cipher
             If CipherLetter <> "#" Then
-                Load_CipherText(CipherCtr) += CipherLetter
+                CipherTokens(CipherCtr) += CipherLetter
             Else
                 CipherCtr += 1
                 TokenCtr += 1
             End If
         Next
-        Dim Token_TokenKeys As Double = 0.1 * TokenCtr
-        Dim Token_Ctr = TokenCtr
+        Dim KeyScale As Double = 0.1 * TokenCtr
+        Dim TokenWeight = TokenCtr
 
         Dim CipherTextAsciis(TokenCtr - 1) As Char
         For TokenCnt As Integer = 0 To TokenCtr - 1
-            ' Token_Ctr counts down, so the first token is multiplied by the token count and the
-            ' last by 1, minus TokenKeys × 0.1 × token count, rounded to Integer. With key 1 and
+            ' TokenWeight counts down, so the first token is multiplied by the token count and the
+            ' last by 1, minus TokenKey × 0.1 × token count, rounded to Integer. With key 1 and
             ' the single token "1000001.1": 1000001.1 − 0.1 = 1000001, read as binary 65, which is
             ' 'A'.
-            Dim CipherKey As Integer = Load_CipherText(TokenCnt) * (Token_Ctr) - (TokenKeys * Token_TokenKeys)
+            Dim CipherKey As Integer = CipherTokens(TokenCnt) * TokenWeight - TokenKey * KeyScale
             ' The rounded value must read as binary: a digit 2 to 9, a minus sign or a space
             ' abandons the whole string.
             If InStr(CipherKey, 2) Or InStr(CipherKey, "-") Or InStr(CipherKey, 3) Or InStr(CipherKey, 4) Or InStr(CipherKey, 5) Or InStr(CipherKey, 6) Or InStr(CipherKey, 7) Or InStr(CipherKey, 8) Or InStr(CipherKey, 9) Or InStr(CipherKey, " ") Then
                 InvalidKey = True
                 Return Nothing
             Else
-                Dim Key As Char = Chr(Bin_To_Dec(CipherKey))
-                CipherTextAsciis(TokenCnt) = Key
+                CipherTextAsciis(TokenCnt) = Chr(Bin_To_Dec(CipherKey))
             End If
-            Token_Ctr -= 1
+            TokenWeight -= 1
         Next
         Dim Result As String = Nothing
         For i = 0 To CipherTextAsciis.Length - 1
@@ -152,7 +151,7 @@ Module CTES_Crypt
     ''' Each character code becomes its binary digits stored as an Integer ('A' → 1000001). The
     ''' first two values are summed, then half of every second value from index 2 is added. For "AB"
     ''' the key is 1000001 + 1000010 = 2000011. Empty Text fails on index 1, and overflow also
-    ''' returns False, leaving TokenKeys unchanged.
+    ''' returns False, leaving TokenKey unchanged.
     ''' </summary>
     Public Function CreateKey(ByVal Text As String) As Boolean
         Dim Key As Integer = 0
@@ -167,7 +166,7 @@ Module CTES_Crypt
                 If i = 0 Then
                     Key = StringArray(i) + StringArray(i + 1)
                     ' With Next this moves i to 2, since both first values are already in Key.
-                    i += 1 'String(1)
+                    i += 1
                 ElseIf i = Text.Length Then
                     ' Reached only when Text.Length is even; this trailing slot is never filled,
                     ' so it holds 0.
@@ -180,7 +179,7 @@ Module CTES_Crypt
         Catch ex As Exception
             Return False
         End Try
-        TokenKeys = Key
+        TokenKey = Key
         Return True
     End Function
 End Module
